@@ -264,7 +264,7 @@ Partial Class Inventory_SearchDocument
                         vdGroupID = ddlVendorGroup.SelectedValue
                     End If
 
-                    SearchDocument(documentTypeID, ddlDocumentStatus.SelectedValue, ddlInv.SelectedValue, startDate, endDate, ddlVendorGroup.SelectedValue, ddlVendor.SelectedValue, InvId)
+                    SearchDocument(documentTypeID, ddlDocumentStatus.SelectedValue, ddlInv.SelectedValue, startDate, endDate, vdGroupID, vendorID, InvId)
                 End If
             Catch ex As Exception
 
