@@ -77,11 +77,13 @@ Namespace POSMySQL.POSControl
                 Return list
             End Function
 
+            Private Shared ReadOnly ThaiMonths() As String = {"มกราคม", "กุมภาพันธ์", "มีนาคม", "เมษายน", "พฤษภาคม", "มิถุนายน",
+                                                              "กรกฎาคม", "สิงหาคม", "กันยายน", "ตุลาคม", "พฤศจิกายน", "ธันวาคม"}
+
             Public Shared Function Month(ByVal langID As Integer) As List(Of DropDownListDate_Data)
-                Dim names As Globalization.DateTimeFormatInfo = New Globalization.CultureInfo(If(langID = 1, "th-TH", "en-US")).DateTimeFormat
                 Dim list As New List(Of DropDownListDate_Data)
                 For m As Integer = 1 To 12
-                    list.Add(New DropDownListDate_Data With {.Value = m, .Text = names.GetMonthName(m)})
+                    list.Add(New DropDownListDate_Data With {.Value = m, .Text = If(langID = 1, ThaiMonths(m - 1), Globalization.CultureInfo.InvariantCulture.DateTimeFormat.GetMonthName(m))})
                 Next
                 Return list
             End Function
