@@ -25,4 +25,6 @@ sleep 1
 MONO_IOMAP=all setsid fastcgi-mono-server4 --applications=/:"$PWD/src" --socket=tcp:127.0.0.1:9000 \
     > /tmp/inventory-fastcgi.log 2>&1 < /dev/null &
 nginx -c "$PWD/nginx.conf"
-echo "http://127.0.0.1:8080/SearchDocument.aspx?documentTypeID=1&InvenID=1&StaffRoleID=2&LangID=2&requestFormID=PurchaseDocument_New"
+url="http://127.0.0.1:8080/SearchDocument.aspx?documentTypeID=1&InvenID=1&StaffRoleID=2&LangID=2&requestFormID=PurchaseDocument_New"
+for i in $(seq 60); do curl -sf -o /dev/null "$url" && break; sleep 1; done
+echo "$url"
