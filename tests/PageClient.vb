@@ -2,7 +2,7 @@ Imports MySql.Data.MySqlClient
 
 'Opens the page started by start.sh as a browser would, in a session of its own, and posts its form back.
 Public Class PageClient
-    Public Const ConnectionString As String = "server=127.0.0.1;database=inventory;uid=inventory;pwd=inventory;charset=utf8mb4;SslMode=None;Allow User Variables=true"
+    Private Const ConnectionString As String = "server=127.0.0.1;database=inventory;uid=inventory;pwd=inventory;charset=utf8mb4;SslMode=None;Allow User Variables=true"
     Private ReadOnly cookies As New CookieContainer
     Private url As String
     Public Property Html As String
@@ -10,11 +10,16 @@ Public Class PageClient
 
     'the sample rows, loaded once before the first test
     Shared Sub New()
-        Using cnn As New MySqlConnection(ConnectionString)
-            cnn.Open()
+        Using cnn As MySqlConnection = OpenConnection()
             Call New MySqlCommand(File.ReadAllText(Path.Combine(AppContext.BaseDirectory, "sample.sql")), cnn).ExecuteNonQuery()
         End Using
     End Sub
+
+    Public Shared Function OpenConnection() As MySqlConnection
+        Dim cnn As New MySqlConnection(ConnectionString)
+        cnn.Open()
+        Return cnn
+    End Function
 
     Public Function Open(ByVal query As String) As String
         url = "http://127.0.0.1:8080/SearchDocument.aspx?" & query
@@ -77,5 +82,10 @@ Public Class PageClient
 
     Public Function Documents() As String()
         Return Rows().Select(Function(r) r(1)).ToArray()
+    End Function
+
+    'the addresses that the result table's links open in the opener
+    Public Function Links() As String()
+        Return Regex.Matches(Html, "location.href='([^']*)'").Cast(Of Match).Select(Function(m) WebUtility.HtmlDecode(m.Groups(1).Value)).ToArray()
     End Function
 End Class
