@@ -970,7 +970,7 @@ Partial Class Inventory_SearchDocument
                 Case ActionSearchForm.SearchDocumentForCreatePOFromPR
                     listStatusData = Documents.Status(langID, Documents.ActionForm.CreateNewPO)
                 Case ActionSearchForm.SearchDocumentNormal
-                    listStatusData = Documents.Status(langID)
+                    listStatusData = If(documentTypeID = 1 OrElse documentTypeID = 63, Documents.StatusForPORO(langID), Documents.Status(langID))
                 Case Else
                     listStatusData = Documents.Status(langID)
             End Select

@@ -44,6 +44,7 @@ Public Class PageTests
         Dim page As New PageClient
         page.Open(PurchaseOrders)
         Assert.Equal({"PO-006", "PO-007", "PO-008", "PO-003", "PO-002"}, Search(page, StartDate(Today.AddDays(-3)).Concat({"ddlDocumentStatus", "-1"}).ToArray()))
+        Assert.Equal("Partly done", page.Rows()(0)(3))
         Assert.Equal({"PO-002"}, Search(page, "ddlVendor", "2"))
         Dim yesterday As Date = Today.AddDays(-1)
         Assert.Equal({"PO-006", "PO-007", "PO-008", "PO-003"}, Search(page, "ddlVendor", "-1", "RdoDoce_DdlDay", yesterday.Day, "RdoDoce_DdlMonth", yesterday.Month, "RdoDoce_DdlYear", yesterday.Year))
