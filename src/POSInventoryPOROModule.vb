@@ -22,49 +22,22 @@ Namespace POSInventoryPOROModule
 
         'the inventories that the staff role may use and that may make the document type
         Public Function ListInventoryName(ByVal staffRoleID As Integer, ByVal documentTypeID As Integer, ByRef list As List(Of ListInventory_Data), ByRef resultText As String) As Boolean
-            Try
-                Dim dt As DataTable = objDB.List("SELECT s.shopid, s.shopname FROM shops s JOIN staffroleshop r ON r.shopid = s.shopid " &
-                                                 "JOIN documenttypeshop t ON t.shopid = s.shopid WHERE r.staffroleid = @p0 AND t.documenttypeid = @p1 " &
-                                                 "ORDER BY s.shopid", objCnn, staffRoleID, documentTypeID)
-                list = New List(Of ListInventory_Data)
-                For Each row As DataRow In dt.Rows
-                    list.Add(New ListInventory_Data With {.InventoryID = row("shopid"), .InventoryName = row("shopname")})
-                Next
-                Return True
-            Catch ex As Exception
-                resultText = ex.Message
-                Return False
-            End Try
+            Return Fill(list, resultText, Function(row) New ListInventory_Data With {.InventoryID = row("shopid"), .InventoryName = row("shopname")},
+                        "SELECT s.shopid, s.shopname FROM shops s JOIN staffroleshop r ON r.shopid = s.shopid " &
+                        "JOIN documenttypeshop t ON t.shopid = s.shopid WHERE r.staffroleid = @p0 AND t.documenttypeid = @p1 " &
+                        "ORDER BY s.shopid", staffRoleID, documentTypeID)
         End Function
 
         Public Function Vendor_ListVendorGroup(ByRef list As List(Of ListVendorGroup_Data), ByRef resultText As String) As Boolean
-            Try
-                Dim dt As DataTable = objDB.List("SELECT vendorgroupid, vendorgroupname FROM vendorgroup ORDER BY vendorgroupname", objCnn)
-                list = New List(Of ListVendorGroup_Data)
-                For Each row As DataRow In dt.Rows
-                    list.Add(New ListVendorGroup_Data With {.VendorGroupID = row("vendorgroupid"), .VendorGroupName = row("vendorgroupname")})
-                Next
-                Return True
-            Catch ex As Exception
-                resultText = ex.Message
-                Return False
-            End Try
+            Return Fill(list, resultText, Function(row) New ListVendorGroup_Data With {.VendorGroupID = row("vendorgroupid"), .VendorGroupName = row("vendorgroupname")},
+                        "SELECT vendorgroupid, vendorgroupname FROM vendorgroup ORDER BY vendorgroupname")
         End Function
 
         'vendors of the group (all groups for -1) and of the shop (all shops for 1)
         Public Function Vendor_ListVendor(ByVal vendorGroupID As Integer, ByVal vendorShopID As Integer, ByRef list As List(Of ListVendorDetail_Data), ByRef resultText As String) As Boolean
-            Try
-                Dim dt As DataTable = objDB.List("SELECT vendorid, vendorname FROM vendors WHERE (@p0 = -1 OR vendorgroupid = @p0) " &
-                                                 "AND (@p1 = 1 OR shopid = @p1) ORDER BY vendorname", objCnn, vendorGroupID, vendorShopID)
-                list = New List(Of ListVendorDetail_Data)
-                For Each row As DataRow In dt.Rows
-                    list.Add(New ListVendorDetail_Data With {.VendorID = row("vendorid"), .VendorName = row("vendorname")})
-                Next
-                Return True
-            Catch ex As Exception
-                resultText = ex.Message
-                Return False
-            End Try
+            Return Fill(list, resultText, Function(row) New ListVendorDetail_Data With {.VendorID = row("vendorid"), .VendorName = row("vendorname")},
+                        "SELECT vendorid, vendorname FROM vendors WHERE (@p0 = -1 OR vendorgroupid = @p0) " &
+                        "AND (@p1 = 1 OR shopid = @p1) ORDER BY vendorname", vendorGroupID, vendorShopID)
         End Function
 
         Public Function SearchPODocument(ByVal documentTypeID As Integer, ByVal docStatus As Integer, ByVal startDate As Date, ByVal endDate As Date, ByVal inventoryList As String, ByVal vendorID As Integer, ByVal vendorGroupID As Integer, ByVal vendorShopID As Integer) As List(Of SearchDocumentResult_Data)
@@ -150,12 +123,14 @@ Namespace POSInventoryPOROModule
         End Function
 
         Private Function ListAddReduceDocumentType(ByVal docType As Documents.AddReduceDocType, ByRef list As List(Of AddReduceDocumentType_Data), ByRef resultText As String) As Boolean
+            Return Fill(list, resultText, Function(row) New AddReduceDocumentType_Data With {.DocumentTypeID = row("documenttypeid"), .DocumentTypeName = row("documenttypename")},
+                        "SELECT documenttypeid, documenttypename FROM documenttype WHERE addreduce = @p0 ORDER BY documenttypeid", CInt(docType))
+        End Function
+
+        'the rows of the sql made into list; False with the reason in resultText when it fails
+        Private Function Fill(Of T)(ByRef list As List(Of T), ByRef resultText As String, ByVal make As Func(Of DataRow, T), ByVal sql As String, ByVal ParamArray values() As Object) As Boolean
             Try
-                Dim dt As DataTable = objDB.List("SELECT documenttypeid, documenttypename FROM documenttype WHERE addreduce = @p0 ORDER BY documenttypeid", objCnn, CInt(docType))
-                list = New List(Of AddReduceDocumentType_Data)
-                For Each row As DataRow In dt.Rows
-                    list.Add(New AddReduceDocumentType_Data With {.DocumentTypeID = row("documenttypeid"), .DocumentTypeName = row("documenttypename")})
-                Next
+                list = objDB.List(sql, objCnn, values).Rows.Cast(Of DataRow).Select(make).ToList()
                 Return True
             Catch ex As Exception
                 resultText = ex.Message
