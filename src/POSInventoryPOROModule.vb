@@ -8,16 +8,11 @@ Namespace POSInventoryPOROModule
     Public Class POSInventoryPOROModule
         Private objDB As CDBUtil
         Private objCnn As MySqlConnection
-        Private staffID As Integer
-        Private invID As Integer
-        Private langID As Integer
 
+        'staffID, invID and langID are not needed by the searches: staff role, inventories and language come with each call
         Public Sub New(ByVal objDB As CDBUtil, ByVal objCnn As MySqlConnection, ByVal staffID As Integer, ByVal invID As Integer, ByVal langID As Integer)
             Me.objDB = objDB
             Me.objCnn = objCnn
-            Me.staffID = staffID
-            Me.invID = invID
-            Me.langID = langID
         End Sub
 
         'the inventories that the staff role may use and that may make the document type
