@@ -543,7 +543,7 @@ Partial Class Inventory_SearchDocument
     End Function
     Private Function EncodedRequestFormID() As String
         If String.IsNullOrEmpty(requestFormID) Then Return ""
-        Return String.Join("/", Array.ConvertAll(requestFormID.Split("/"c), Function(s As String) Uri.EscapeDataString(s)))
+        Return String.Join("/", Array.ConvertAll(requestFormID.Split(New Char() {"/"c}, StringSplitOptions.RemoveEmptyEntries), Function(s As String) Uri.EscapeDataString(s)))
     End Function
     Public Sub ShowYear()
         Try
@@ -1058,8 +1058,8 @@ Partial Class Inventory_SearchDocument
     Protected Sub btnBack_ServerClick(sender As Object, e As EventArgs) Handles btnBack.ServerClick
         Try
             Dim sLink As String = ""
-            sLink = requestFormID & ".aspx?Action=" & 1 & pms_url
-            Response.Redirect(sLink & "&DocumentID=" & Request.QueryString("DocumentID") & "&DocumentShopID=" & Request.QueryString("DocumentShopID"))
+            sLink = EncodedRequestFormID() & ".aspx?Action=" & 1 & pms_url
+            Response.Redirect(sLink & "&DocumentID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentID")) & "&DocumentShopID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentShopID")))
         Catch ex As Exception
 
         End Try

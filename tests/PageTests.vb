@@ -98,6 +98,8 @@ Public Class PageTests
         Dim common As String = "&LangID=2&StaffID=2&StaffRoleID=2&ROPOAction=0&InvenID=1&DocumentID=4&DocumentShopID=1&OldDocumentID=9&OldDocumentShopID=1&DocumentStatus=2"
         Assert.Equal({"PurchaseDocument_New.aspx?Action=2" & common, "PurchaseDocument_New.aspx?Action=6" & common}, page.Links().Take(2))
         Assert.Equal({"Save As", "-"}, page.Rows().Select(Function(r) r(6)))
+        page.Open("documentTypeID=1&InvenID=1&StaffRoleID=2&LangID=2&requestFormID=%2F%2Fexample.com%2FForm")
+        Assert.StartsWith("example.com/Form.aspx?Action=2&", page.Links()(0))
     End Sub
 
     <Fact>
@@ -142,6 +144,10 @@ Public Class PageTests
         page.Open(PurchaseOrders & "&DocumentID=4&DocumentShopID=1")
         page.Post("__EVENTTARGET", "btnBack")
         Assert.EndsWith("PurchaseDocument_New.aspx?Action=1&LangID=2&StaffID=2&StaffRoleID=2&ROPOAction=0&InvenID=1&DocumentID=4&DocumentShopID=1", page.Location)
+        page.Open("documentTypeID=1&InvenID=1&StaffRoleID=2&LangID=2&requestFormID=http%3A%2F%2Fexample.com%2FForm&DocumentID=4%26Action%3D9")
+        page.Post("__EVENTTARGET", "btnBack")
+        Assert.StartsWith("/http%3A/example.com/Form.aspx?Action=1&", page.Location)
+        Assert.EndsWith("&DocumentID=4%26Action%3d9&DocumentShopID=", page.Location)
     End Sub
 
     <Fact>
