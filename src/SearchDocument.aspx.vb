@@ -230,7 +230,6 @@ Partial Class Inventory_SearchDocument
 
             Try
 
-                Dim bag(2) As String
                 Dim startDate As Date = New Date(RdoDocs_DdlYear.SelectedValue, RdoDocs_DdlMonth.SelectedValue, RdoDocs_DdlDay.SelectedValue)
                 Dim endDate As Date = New Date(RdoDoce_DdlYear.SelectedValue, RdoDoce_DdlMonth.SelectedValue, RdoDoce_DdlDay.SelectedValue)
 
@@ -247,7 +246,6 @@ Partial Class Inventory_SearchDocument
             Try
                 If IsNumeric(Request.Form("ddlDisplay")) Then
 
-                    Dim bag(2) As String
                     Dim startDate As Date = New Date(RdoDocs_DdlYear.SelectedValue, RdoDocs_DdlMonth.SelectedValue, RdoDocs_DdlDay.SelectedValue)
                     Dim endDate As Date = New Date(RdoDoce_DdlYear.SelectedValue, RdoDoce_DdlMonth.SelectedValue, RdoDoce_DdlDay.SelectedValue)
 
@@ -274,7 +272,6 @@ Partial Class Inventory_SearchDocument
     End Sub
     Public Sub SetLanguage()
         Try
-            Dim lang_id As Integer = 0
             Dim langFile As String = "Language02.xml"
             Dim langPath As String = Request.PhysicalApplicationPath
             langPath += "\Resources\"
@@ -355,21 +352,10 @@ Partial Class Inventory_SearchDocument
         End If
     End Sub
     Public Sub ShowReport(ByVal objData As List(Of SearchDocumentResult_Data))
-        Dim strName As String = ""
         Dim cultureInfo As System.Globalization.CultureInfo = System.Globalization.CultureInfo.InvariantCulture
         Dim ipage As Integer
         Dim perpage As Double
         Dim c As Integer
-        Dim sumQty1 As Integer = 0
-        Dim sumQty2 As Integer = 0
-        Dim sumQty3 As Integer = 0
-        Dim sumQtyPickList As Integer = 0
-        Dim sumQtyNow As Integer = 0
-        Dim sumQtyMinimum As Integer = 0
-        Dim sumQtyOrder As Integer = 0
-        Dim sumQtyLast As Integer = 0
-        Dim sumRowSpan As Integer = 0
-        Dim func_update As Integer = 0
 
         Dim parameter As String = ""
 
@@ -791,8 +777,7 @@ Partial Class Inventory_SearchDocument
             ddlVendor.Items.Clear()
 
 
-            Dim dt As New DataTable
-            dt = objDB.List("select * from vendorgroup where vendorgroupid=" & vendorGroupID, objCnn)
+            Dim dt As DataTable = objDB.List("select * from vendorgroup where vendorgroupid=" & vendorGroupID, objCnn)
 
             If dt.Rows.Count > 0 Then
                 vendorShop = dt.Rows(0)("shopid")
@@ -839,8 +824,7 @@ Partial Class Inventory_SearchDocument
     Public Sub SearchDocument(ByVal documentTypeID As Integer, ByVal docStatus As Integer, ByVal docInvID As Integer, ByVal startDate As Date, ByVal endDate As Date, ByVal vendorGroupID As Integer, ByVal vendorID As Integer, ByVal vendorShopID As Integer)
         Try
             'query
-            Dim dt As New DataTable
-            dt = objDB.List("SELECT * FROM vendors WHERE vendorid=" & vendorID, objCnn)
+            Dim dt As DataTable = objDB.List("SELECT * FROM vendors WHERE vendorid=" & vendorID, objCnn)
 
             If dt.Rows.Count > 0 Then
                 vendorShopID = dt.Rows(0)("shopid")
@@ -994,7 +978,6 @@ Partial Class Inventory_SearchDocument
         Try
             ShowVendor(ddlVendorGroup.SelectedValue, InvId)
 
-            Dim bag(2) As String
             Dim startDate As Date = New Date(RdoDocs_DdlYear.SelectedValue, RdoDocs_DdlMonth.SelectedValue, RdoDocs_DdlDay.SelectedValue)
             Dim endDate As Date = New Date(RdoDoce_DdlYear.SelectedValue, RdoDoce_DdlMonth.SelectedValue, RdoDoce_DdlDay.SelectedValue)
 
@@ -1006,7 +989,6 @@ Partial Class Inventory_SearchDocument
     End Sub
     Protected Sub btnSearchDocument_ServerClick(sender As Object, e As EventArgs) Handles btnSearchDocument.ServerClick
         Try
-            Dim bag(2) As String
 
             If RdoDocs_DdlYear.SelectedValue > -1 And RdoDocs_DdlMonth.SelectedValue > -1 And RdoDocs_DdlDay.SelectedValue > -1 And _
                RdoDoce_DdlYear.SelectedValue > -1 And RdoDoce_DdlMonth.SelectedValue > -1 And RdoDoce_DdlDay.SelectedValue > -1 Then
@@ -1069,7 +1051,6 @@ Partial Class Inventory_SearchDocument
     Public Sub LoadAddReduceTypeIntoCombo(lang_id As Integer)
         ddlAddReduce.Items.Clear()
 
-        Dim defaultLangID As Integer = 0
         Dim langFile As String = "Language02.xml"
         Dim langPath As String = Request.PhysicalApplicationPath
         langPath += "\Resources\"
