@@ -197,7 +197,7 @@ Partial Class Inventory_SearchDocument
 
             'Document Status
             If Request.QueryString("ROPOAction") IsNot Nothing Then
-                Select Case CInt(ROPOAction)
+                Select Case ROPOAction
                     Case ActionSearchForm.SearchDocumentForCreateROPO
                         ShowDocumentStatus(ActionSearchForm.SearchDocumentForCreateROPO)
                     Case ActionSearchForm.SearchDocumentForCreatePOFromPR
@@ -401,7 +401,7 @@ Partial Class Inventory_SearchDocument
         sb.Append("<tr style=""height:30px;"">")
         sb.Append("<th style=""width:2%;"">#</th>")
         sb.Append("<th nowrap=""nowrap"" style=""width:15%;"">" & lh1 & "</th>")
-        If ((documentTypeID = 2) And (CInt(ROPOAction) = ActionSearchForm.SearchDocumentNormal)) Then
+        If ((documentTypeID = 2) And (ROPOAction = ActionSearchForm.SearchDocumentNormal)) Then
             sb.Append("<th nowrap=""nowrap"" style=""width:15%;"">" & lh2 & "</th>")
         End If
         sb.Append(" <th nowrap=""nowrap"" style=""width:15%;"">" & lh3 & "</th>")
@@ -446,11 +446,11 @@ Partial Class Inventory_SearchDocument
                 sb.Append("<td style=""text-align:center;"">" & (c + 1) & "</td>")
 
                 ' กำหนดช่อง document ให้เชื่อมโยงกับ document type ของเอกสาร
-                If (CInt(documentTypeID) = 2 And CInt(ROPOAction) = 1) Then
+                If (documentTypeID = 2 And ROPOAction = 1) Then
                     ' กรณี สร้างใบเสร็จ, ตรวจนับสต๊อกจาก ใบส่งสินค้า > ให้เชื่อมโยงไปที่ใบรับสินค้า
                     sLink = EncodedRequestFormID() & ".aspx?Action=" & ActionForm.LoadForCreateDocument & pms_url
                     sb.Append("<td><a href=""#"" onclick=""avascript:window.parent.opener.document.location.href='" & OpenerLinkScript(sLink & "&DocumentID=" & objData(c).DocumentID & "&DocumentShopID=" & objData(c).DocumentShopID & "&OldDocumentID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentID")) & "&OldDocumentShopID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentShopID")) & "&DocumentStatus=" & objData(c).DocumentStatus) & "';window.close();"">" & HttpUtility.HtmlEncode(objData(c).DocumentNumber) & "</a></td>")
-                ElseIf (CInt(documentTypeID) = 1 And CInt(ROPOAction) = 3) Then
+                ElseIf (documentTypeID = 1 And ROPOAction = 3) Then
                     ' กรณี สร้างใบสั่งซื้อจาก ใบเสนอซื้อ > ให้เชื่อมโยงไปที่ใบเสนอซื้อ
                     sLink = EncodedRequestFormID() & ".aspx?Action=" & ActionForm.LoadForCreateDocument & pms_url
                     sb.Append("<td><a href=""#"" onclick=""avascript:window.parent.opener.document.location.href='" & OpenerLinkScript(sLink & "&DocumentID=" & objData(c).DocumentID & "&DocumentShopID=" & objData(c).DocumentShopID & "&OldDocumentID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentID")) & "&OldDocumentShopID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentShopID")) & "&DocumentStatus=" & objData(c).DocumentStatus) & "';window.close();"">" & HttpUtility.HtmlEncode(objData(c).DocumentNumber) & "</a></td>")
@@ -460,16 +460,16 @@ Partial Class Inventory_SearchDocument
                 End If
 
 
-                If ((documentTypeID = 2) And (CInt(ROPOAction) = ActionSearchForm.SearchDocumentNormal)) Then
+                If ((documentTypeID = 2) And (ROPOAction = ActionSearchForm.SearchDocumentNormal)) Then
                     sb.Append("<td>" & HttpUtility.HtmlEncode(objData(c).DocumentRefNumber) & "</td>")
                 End If
 
 
                 sb.Append("<td>" & objData(c).DocumentDate.ToString("dd-MM-yyyy", cultureInfo) & "</td>")
 
-                If (CInt(documentTypeID) = 2 And CInt(ROPOAction) = 1) Then
+                If (documentTypeID = 2 And ROPOAction = 1) Then
                     sb.Append("<td>" & ShowStatusName(objData(c).DocumentStatus, ActionSearchForm.SearchDocumentForCreateROPO) & "</td>")
-                ElseIf (CInt(documentTypeID) = 1 And CInt(ROPOAction) = 3) Then
+                ElseIf (documentTypeID = 1 And ROPOAction = 3) Then
                     sb.Append("<td>" & ShowStatusName(objData(c).DocumentStatus, ActionSearchForm.SearchDocumentForCreatePOFromPR) & "</td>")
                 Else
                     sb.Append("<td>" & ShowStatusName(objData(c).DocumentStatus, ActionSearchForm.SearchDocumentNormal) & "</td>")
@@ -497,7 +497,7 @@ Partial Class Inventory_SearchDocument
 
         sb.Append("<tfoot>")
         sb.Append("<tr>")
-        If (CInt(documentTypeID) = 2 And CInt(ROPOAction) = 2) Then
+        If (documentTypeID = 2 And ROPOAction = 2) Then
             sb.Append("<td colspan=""8"">")
         Else
             sb.Append("<td colspan=""7"">")
@@ -870,7 +870,7 @@ Partial Class Inventory_SearchDocument
                 Case 1
 
                     'ค้นหาใบเสนอซื้อ เฉพาะ ใบที่ยังไม่สร้างใบสั่งซื้อ
-                    If CInt(ROPOAction) = ActionSearchForm.SearchDocumentForCreatePOFromPR Then
+                    If ROPOAction = ActionSearchForm.SearchDocumentForCreatePOFromPR Then
                         Dim strStatusStr As String = ""
                         If docStatus = -1 Then
                             strStatusStr = "2,3"
@@ -887,7 +887,7 @@ Partial Class Inventory_SearchDocument
                 Case 2
 
                     'ค้นหาใบสั่งซื้อ เฉพาะ ใบที่ยังไม่สร้างใบรับสินค้า
-                    If CInt(ROPOAction) = ActionSearchForm.SearchDocumentForCreateROPO Then
+                    If ROPOAction = ActionSearchForm.SearchDocumentForCreateROPO Then
                         Dim strStatusStr As String = ""
                         If docStatus = -1 Then
                             strStatusStr = "2,3"
