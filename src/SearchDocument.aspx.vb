@@ -446,11 +446,11 @@ Partial Class Inventory_SearchDocument
                 sb.Append("<td style=""text-align:center;"">" & (c + 1) & "</td>")
 
                 ' กำหนดช่อง document ให้เชื่อมโยงกับ document type ของเอกสาร
-                If (documentTypeID = 2 And ROPOAction = 1) Then
+                If (documentTypeID = 2 And ROPOAction = ActionSearchForm.SearchDocumentForCreateROPO) Then
                     ' กรณี สร้างใบเสร็จ, ตรวจนับสต๊อกจาก ใบส่งสินค้า > ให้เชื่อมโยงไปที่ใบรับสินค้า
                     sLink = EncodedRequestFormID() & ".aspx?Action=" & ActionForm.LoadForCreateDocument & pms_url
                     sb.Append("<td><a href=""#"" onclick=""avascript:window.parent.opener.document.location.href='" & OpenerLinkScript(sLink & "&DocumentID=" & objData(c).DocumentID & "&DocumentShopID=" & objData(c).DocumentShopID & "&OldDocumentID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentID")) & "&OldDocumentShopID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentShopID")) & "&DocumentStatus=" & objData(c).DocumentStatus) & "';window.close();"">" & HttpUtility.HtmlEncode(objData(c).DocumentNumber) & "</a></td>")
-                ElseIf (documentTypeID = 1 And ROPOAction = 3) Then
+                ElseIf (documentTypeID = 1 And ROPOAction = ActionSearchForm.SearchDocumentForCreatePOFromPR) Then
                     ' กรณี สร้างใบสั่งซื้อจาก ใบเสนอซื้อ > ให้เชื่อมโยงไปที่ใบเสนอซื้อ
                     sLink = EncodedRequestFormID() & ".aspx?Action=" & ActionForm.LoadForCreateDocument & pms_url
                     sb.Append("<td><a href=""#"" onclick=""avascript:window.parent.opener.document.location.href='" & OpenerLinkScript(sLink & "&DocumentID=" & objData(c).DocumentID & "&DocumentShopID=" & objData(c).DocumentShopID & "&OldDocumentID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentID")) & "&OldDocumentShopID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentShopID")) & "&DocumentStatus=" & objData(c).DocumentStatus) & "';window.close();"">" & HttpUtility.HtmlEncode(objData(c).DocumentNumber) & "</a></td>")
@@ -467,9 +467,9 @@ Partial Class Inventory_SearchDocument
 
                 sb.Append("<td>" & objData(c).DocumentDate.ToString("dd-MM-yyyy", cultureInfo) & "</td>")
 
-                If (documentTypeID = 2 And ROPOAction = 1) Then
+                If (documentTypeID = 2 And ROPOAction = ActionSearchForm.SearchDocumentForCreateROPO) Then
                     sb.Append("<td>" & ShowStatusName(objData(c).DocumentStatus, ActionSearchForm.SearchDocumentForCreateROPO) & "</td>")
-                ElseIf (documentTypeID = 1 And ROPOAction = 3) Then
+                ElseIf (documentTypeID = 1 And ROPOAction = ActionSearchForm.SearchDocumentForCreatePOFromPR) Then
                     sb.Append("<td>" & ShowStatusName(objData(c).DocumentStatus, ActionSearchForm.SearchDocumentForCreatePOFromPR) & "</td>")
                 Else
                     sb.Append("<td>" & ShowStatusName(objData(c).DocumentStatus, ActionSearchForm.SearchDocumentNormal) & "</td>")
@@ -497,7 +497,7 @@ Partial Class Inventory_SearchDocument
 
         sb.Append("<tfoot>")
         sb.Append("<tr>")
-        If (documentTypeID = 2 And ROPOAction = 2) Then
+        If (documentTypeID = 2 And ROPOAction = ActionSearchForm.SearchDocumentNormal) Then
             sb.Append("<td colspan=""8"">")
         Else
             sb.Append("<td colspan=""7"">")
@@ -1040,7 +1040,7 @@ Partial Class Inventory_SearchDocument
     Protected Sub btnBack_ServerClick(sender As Object, e As EventArgs) Handles btnBack.ServerClick
         Try
             Dim sLink As String = ""
-            sLink = EncodedRequestFormID() & ".aspx?Action=" & 1 & pms_url
+            sLink = EncodedRequestFormID() & ".aspx?Action=" & ActionForm.LoadOldDocument & pms_url
             Response.Redirect(sLink & "&DocumentID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentID")) & "&DocumentShopID=" & HttpUtility.UrlEncode(Request.QueryString("DocumentShopID")))
         Catch ex As Exception
 
@@ -1059,11 +1059,11 @@ Partial Class Inventory_SearchDocument
 
         'Reduce
         Me.ddlAddReduce.Items.Insert(0, InventoryUtil.GetLangText(ListLangData, 5, "ใบปรับลดสต๊อก"))
-        Me.ddlAddReduce.Items(0).Value = 2
+        Me.ddlAddReduce.Items(0).Value = Documents.AddReduceDocType.ReduceStock
 
         'Add
         Me.ddlAddReduce.Items.Insert(1, InventoryUtil.GetLangText(ListLangData, 6, "ใบปรับเพิ่มสต๊อก"))
-        Me.ddlAddReduce.Items(1).Value = 1
+        Me.ddlAddReduce.Items(1).Value = Documents.AddReduceDocType.AddStock
     End Sub
 
     Protected Sub ddlAddReduce_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ddlAddReduce.SelectedIndexChanged
